@@ -1,4 +1,4 @@
-Module Module1
+Public Module Module1
     ''' <summary>
     ''' Declare without Ansi, Unicode or Auto marshals String arguments as ANSI, so szip reaches the
     ''' library as a narrow null-terminated string.
